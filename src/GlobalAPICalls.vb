@@ -6,11 +6,11 @@ Public Class GlobalAPICalls
     Private Sub New()
     End Sub
     Public Shared Function GetLogonDistrict() As String
-        Return QSSNETBase.TELTANORClass.UserDiNo
+        Return TELTANORNetBase.TELTANORClass.UserDiNo
     End Function
 
     Public Shared Function GetLogonDistrictAsInteger() As Integer
-        Return Convert.ToInt32(QSSNETBase.TELTANORClass.UserDiNo)
+        Return Convert.ToInt32(TELTANORNetBase.TELTANORClass.UserDiNo)
     End Function
 
     Public Shared Function GetDistrictAsInteger(diNo As String) As Integer

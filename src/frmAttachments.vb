@@ -182,7 +182,7 @@ Public Class frmAttachments
 
     Private Sub frmAttachments_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyClass.FormClosing
         SaveFormSettings(Me, "")
-        SaveGridSettings(grdMain, True, True, True, "frmAttachments")
+        SaveGridSettings(grdMain, True, True, True, "frmAttachmentsGrid")
         QSSXDSProxy.UpdateSettings()
     End Sub
 

@@ -963,7 +963,7 @@ Public Class frmNotes
 
         Dim ReturnedNotes As List(Of TELTANORNetRestClients.DTO.HRSPay.Hrrq.HRRQHrTextRequestsDto) = Nothing
 
-        Dim success = New TELTANORNetRestClients.WebApiSyncCalls(Of TELTANORNetRestClients.DTO.HRSPay.Hrrq.HRRQHrTextRequestsDto).GetListOfRecords(
+        Dim success = (New TELTANORNetRestClients.WebApiSyncCalls(Of TELTANORNetRestClients.DTO.HRSPay.Hrrq.HRRQHrTextRequestsDto)).GetListOfRecords(
                 String.Format("/HrrqHRText/{0}/{1}/{2}", GlobalAPICalls.GetLogonDistrict, Type, Reference),
                 ReturnedNotes, statusString)
 
@@ -1091,7 +1091,7 @@ Public Class frmNotes
         Dim statusString = ""
         Dim ReturnedText As String = Nothing
 
-        Dim success = New TELTANORNetRestClients.WebApiSyncCalls(Of String).AddSingleRecord(Of TELTANORNetRestClients.DTO.HRSPay.Hrrq.HRRQHrTextForCreationDto)(
+        Dim success = (New TELTANORNetRestClients.WebApiSyncCalls(Of String)).AddSingleRecord(Of TELTANORNetRestClients.DTO.HRSPay.Hrrq.HRRQHrTextForCreationDto)(
               String.Format("/HrrqHRText/{0}/{1}/{2}", GlobalAPICalls.GetLogonDistrict, Type, Reference), ReturnedText, statusString, dto)
 
         If success Then

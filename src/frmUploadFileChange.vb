@@ -5,7 +5,7 @@ Imports LorroZo.TELTANORNetBase
 
 Public Class frmUploadFileChange
 
-    Private _SSManager As QsSnetBase.TELTANORStatusStripManager
+    Private _SSManager As TELTANORNetBase.TELTANORStatusStripManager
     Private _InitialLoad As Boolean = False ' Initial Load Flag
     Private _Mode As TELTANOREnumerations.DATA_FORM_MODE
     Private Shared mySocket As TELTANORSocketProxy
@@ -31,7 +31,7 @@ Public Class frmUploadFileChange
         ' This call is required by the Windows Form Designer.
         Me.InitializeComponent()
 
-        Me.Icon = QsSnetBase.TELTANORGlobal.GetTELTANORIcon("icoGLAPPLICATION24")
+        Me.Icon = TELTANORNetBase.TELTANORGlobal.GetTELTANORIcon("icoGLAPPLICATION24")
 
         ' Add any initialization after the InitializeComponent() call.
         Me._District = pDistrict
@@ -452,7 +452,7 @@ Public Class frmUploadFileChange
 
     Private Sub DisplayStatus(ByVal msg As String)
 
-        QsSnetBase.TELTANORStatusStripManager.setStatusMessage(Me, msg)
+        TELTANORNetBase.TELTANORStatusStripManager.setStatusMessage(Me, msg)
 
     End Sub
 
@@ -473,25 +473,25 @@ Public Class frmUploadFileChange
     End Sub
     Private Sub SetupIcons()
         Me.mnuClose.ToolTipText = "Close this Form"
-        Me.mnuClose.Image = QsSnetBase.TELTANORGlobal.GetTELTANORIcon("icoEXITS24").ToBitmap
+        Me.mnuClose.Image = TELTANORNetBase.TELTANORGlobal.GetTELTANORIcon("icoEXITS24").ToBitmap
 
         Me.mnuSave.ToolTipText = "Save"
-        Me.mnuSave.Image = QsSnetBase.TELTANORGlobal.GetTELTANORIcon("icoDISJ24").ToBitmap
+        Me.mnuSave.Image = TELTANORNetBase.TELTANORGlobal.GetTELTANORIcon("icoDISJ24").ToBitmap
 
         Me.tsbClose.ToolTipText = "Close [F12]"
-        Me.tsbClose.Image = QsSnetBase.TELTANORGlobal.GetTELTANORIcon("icoEXITS24").ToBitmap
+        Me.tsbClose.Image = TELTANORNetBase.TELTANORGlobal.GetTELTANORIcon("icoEXITS24").ToBitmap
 
         Me.tsbSave.ToolTipText = "Save [F9]"
-        Me.tsbSave.Image = QsSnetBase.TELTANORGlobal.GetTELTANORIcon("icoDISJ24").ToBitmap
+        Me.tsbSave.Image = TELTANORNetBase.TELTANORGlobal.GetTELTANORIcon("icoDISJ24").ToBitmap
 
     End Sub
     Private Sub setupFormCaption()
         Try
-            QsSnetBase.CoreRoutines.SetupFormCaption(Me, "Change Attachment", QsSnetBase.TELTANORClass.UserDiNo & " - " & Me._DistrictName, "TELTANOR/OASIS")
+            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Change Attachment", TELTANORNetBase.TELTANORClass.UserDiNo & " - " & Me._DistrictName, "TELTANOR/OASIS")
         Catch ex As Exception
             ' If the caption call fails with the district name, it is retried with "NO NAME" in
             ' its place.
-            QsSnetBase.CoreRoutines.SetupFormCaption(Me, "Change Attachment", QsSnetBase.TELTANORClass.UserDiNo & " - " & "NO NAME", "TELTANOR/OASIS")
+            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Change Attachment", TELTANORNetBase.TELTANORClass.UserDiNo & " - " & "NO NAME", "TELTANOR/OASIS")
         End Try
    End Sub
     Private Sub UpdateProgressBar(ByVal Percent As Integer, ByVal ProgressBarOn As Boolean)
