@@ -16,6 +16,7 @@ Module Program
         TELTANORClass.ServerUserName = ConfigurationManager.AppSettings("ServerUserName")
         TELTANORClass.UserDiNo = ConfigurationManager.AppSettings("UserDiNo")
         TELTANORClass.UserYear = ConfigurationManager.AppSettings("UserYear")
+        If Not GlobalAPICalls.InitializeRestClientBaseUrl() Then Return
         Application.EnableVisualStyles()
 
         If args.Length >= 4 AndAlso args(0) = "attachments" Then
