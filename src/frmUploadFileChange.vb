@@ -432,6 +432,7 @@ Public Class frmUploadFileChange
 
             If webdao.UpDateSingleRecord("/Attachments/UpdateURLDescriptionQCCAsync", pModel, strError, changeURLData) Then
 
+                RaiseEvent AttachmentAdded()
                 Me.Enabled = True
 
                 ' Closing raises FormClosing, which saves the window settings.

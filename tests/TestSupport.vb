@@ -6,8 +6,6 @@ Imports LorroZo.TELTANORNetBase
 Imports TELTANORNetRestClients
 Imports TELTANORNetRestClients.DTO.SysCtl.Attachments
 
-<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' What the tests share: the Web API stand-in started once in this process on a free loopback
 ''' port, the log-in as the calling program does it, and answers to the dialogs that the code
@@ -55,6 +53,11 @@ Public Module TestSupport
         Dim request As New AttachmentsUploadRequestQCCDto With {.AppId = appId, .DiNo = 1, .YrNo = 2025, .DocType = docType, .Key = key,
                                                                  .FileType = fileType, .Description = description, .AttachmentFile = data}
         Assert.True(New WebApiSyncCalls(Of AttachmentsUploadDto)().AddSingleRecord("/Attachments/UploadAttachmentDataQCC", reply, errorMessage, request), errorMessage)
+    End Sub
+
+    ''' <summary>Marks the attachment deleted on the server; one already marked is removed for good.</summary>
+    Public Sub DeleteOnServer(ByVal docId As String, ByVal key As String)
+        Assert.True(New WebApiSyncCalls(Of String)().DeleteSingleRecord($"/Attachments/DeleteAttachmentData/{docId}/{key}/Y", ""))
     End Sub
 
     ''' <summary>Lets the form's events run.</summary>
@@ -145,7 +148,9 @@ Public Module TestSupport
                 End If
                 For Each f In Application.OpenForms.Cast(Of Form).ToList
                     If queue.Count > 0 AndAlso f.Visible AndAlso queue.Peek.Match(f) Then
-                        queue.Dequeue().Act(f)
+                        ' Run after this tick, so the timer goes on while the answer waits in a dialog.
+                        Dim answerStep = queue.Dequeue()
+                        f.BeginInvoke(Sub() answerStep.Act(f))
                         Exit For
                     End If
                 Next
