@@ -176,6 +176,7 @@ Public Class AttachmentsTests
 
         form.tsbDelete.PerformClick()
         Assert.Equal({"Y"}, Cells(grd, "Deleted"))
+        Assert.Equal("Record deleted", CType(form.Controls("ssTELTANORStatus"), StatusStrip).Items(0).Text)
         SelectRow(grd, "Description", "contract")
         form.tsbUnDelete.PerformClick()
         Assert.Equal({"N"}, Cells(grd, "Deleted"))

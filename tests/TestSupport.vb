@@ -14,6 +14,7 @@ Imports TELTANORNetRestClients.DTO.SysCtl.Attachments
 Public Module TestSupport
 
     Private _Server As WebApi.WebApiServer
+    Private _Url As String
     Private _KeyCount As Integer
     Public DataFolder As String
 
@@ -25,10 +26,11 @@ Public Module TestSupport
             probe.Stop()
             _Server = New WebApi.WebApiServer(port, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "usersecs.txt"))
             _Server.Start()
-            TELTANORClass.WEBAPIURL = "http://127.0.0.1:" & port & "/api"
+            _Url = "http://127.0.0.1:" & port & "/api"
             DataFolder = Path.Combine(Path.GetTempPath(), "LorroZoTests" & port)
             TELTANORGlobal.TELTANORPathDataQCCUser = DataFolder
         End If
+        TELTANORClass.WEBAPIURL = _Url
         TELTANORClass.UserName = user
         TELTANORClass.ServerUserName = user
         TELTANORClass.UserDiNo = "01"
@@ -131,8 +133,17 @@ Public Module TestSupport
     ''' </summary>
     Public Function Expect(ParamArray steps() As DialogStep) As Queue(Of DialogStep)
         Dim queue As New Queue(Of DialogStep)(steps)
-        Dim started As DateTime = DateTime.Now
+        Watch(queue, DateTime.Now)
+        Return queue
+    End Function
+
+    ''' <summary>
+    ''' Each answer gets a timer of its own: a timer does not tick again while its tick waits in
+    ''' the dialog that its answer opens.
+    ''' </summary>
+    Private Sub Watch(ByVal queue As Queue(Of DialogStep), ByVal started As DateTime)
         Dim timer As New Timer With {.Interval = 100}
+        Dim seen As Form = Nothing
         AddHandler timer.Tick,
             Sub()
                 If DateTime.Now - started > TimeSpan.FromSeconds(20) Then
@@ -142,21 +153,18 @@ Public Module TestSupport
                     Next
                     Return
                 End If
-                If queue.Count = 0 Then
+                ' A dialog is answered on the tick after the one that first sees it, once it waits for the user.
+                Dim shown = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso queue.Peek.Match(f))
+                Dim answered = If(shown Is seen, shown, Nothing)
+                seen = shown
+                If answered IsNot Nothing Then
                     timer.Stop()
-                    Return
+                    Dim answerStep = queue.Dequeue()
+                    If queue.Count > 0 Then Watch(queue, started)
+                    answerStep.Act(answered)
                 End If
-                For Each f In Application.OpenForms.Cast(Of Form).ToList
-                    If queue.Count > 0 AndAlso f.Visible AndAlso queue.Peek.Match(f) Then
-                        ' Run after this tick, so the timer goes on while the answer waits in a dialog.
-                        Dim answerStep = queue.Dequeue()
-                        f.BeginInvoke(Sub() answerStep.Act(f))
-                        Exit For
-                    End If
-                Next
             End Sub
         timer.Start()
-        Return queue
-    End Function
+    End Sub
 
 End Module

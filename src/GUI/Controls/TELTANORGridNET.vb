@@ -84,6 +84,16 @@ Namespace GUI.Controls
             End Set
         End Property
 
+        ''' <summary>A column bound by name after the data source is set reads its field from then on.</summary>
+        Protected Overrides Sub OnColumnDataPropertyNameChanged(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnDataPropertyNameChanged(e)
+            If DataSource IsNot Nothing Then
+                Dim source As Object = DataSource
+                DataSource = Nothing
+                DataSource = source
+            End If
+        End Sub
+
         ''' <summary>The current row's index, -1 with none.</summary>
         Public ReadOnly Property RowIndex As Integer
             Get
@@ -118,13 +128,13 @@ Namespace GUI.Controls
         Public Sub OutputGrid()
             Dim columns = Me.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList
             Dim output As New StringBuilder
-            output.AppendLine(String.Join(",", columns.Select(Function(c) CsvField(c.HeaderText))))
+            output.Append(String.Join(",", columns.Select(Function(c) CsvField(c.HeaderText)))).Append(vbCrLf)
             For Each row As DataGridViewRow In Rows
                 If row.Visible AndAlso Not row.IsNewRow Then
-                    output.AppendLine(String.Join(",", columns.Select(Function(c) CsvField(row.Cells(c.Index).FormattedValue))))
+                    output.Append(String.Join(",", columns.Select(Function(c) CsvField(row.Cells(c.Index).FormattedValue)))).Append(vbCrLf)
                 End If
             Next
-            Dim fileName As String = Path.Combine(FileSaveLocation, Name & "_" & DateTime.Now.ToString("yyyyMMddHHmmssfff") & ".csv")
+            Dim fileName As String = Path.Combine(FileSaveLocation, If(Name = "", "GridOutput", Name) & "_" & DateTime.Now.ToString("yyyyMMddHHmmssfff") & ".csv")
             File.WriteAllText(fileName, output.ToString)
             ShellExecuteA(If(IsHandleCreated, Handle, IntPtr.Zero), "open", fileName, "", "", 1)
         End Sub
