@@ -390,9 +390,9 @@ Public Class frmUploadFileChange
         Dim FORM_W As Integer
         Dim FORM_H As Integer
 
-        ' These match GroupBox1's designer size of 579x131, not the form's 610x236 client size.
-        FORM_W = 579
-        FORM_H = 131
+        ' The form's default size: its 610x236 client area with the window's borders.
+        FORM_W = 626
+        FORM_H = 275
 
         'Loads user preferences
         Dim theForm As Form = Me

@@ -117,15 +117,18 @@ Public Class AttachmentsTests
         Dim form = Open("REQ")
         SelectRow(Grid(form, "grdMain"), "Description", "Old link")
         Dim shown As String = Nothing
+        Dim fits As Boolean
 
         Expect(Answer(Of frmUploadFileChange)(Sub(f)
                                                   shown = f.txtURL.Text & "|" & f.txtDesc.Text
+                                                  fits = f.ClientRectangle.Contains(f.GroupBox1.Bounds) AndAlso f.GroupBox1.ClientRectangle.Contains(f.txtDesc.Bounds)
                                                   f.txtURL.Text = "https://new.example/b"
                                                   f.txtDesc.Text = "New link"
                                                   f.tsbSave.PerformClick()
                                               End Sub))
         form.tsbChangeURL.PerformClick()
         Assert.Equal("https://old.example/a|Old link", shown)
+        Assert.True(fits)
         Assert.Equal({"New link"}, Cells(Grid(form, "grdMain"), "Description"))
         Assert.Equal("[InternetShortcut]" & vbCrLf & "URL=https://new.example/b", ServerBytes(form, "New link"))
     End Sub
