@@ -1,24 +1,12 @@
 Imports System.IO
 Imports System.Text
-Imports LorroZo.GUI.Controls
 
 ''' <summary>Manage Attachments: the jobs of frmAttachments and its upload and change dialogs.</summary>
 Public Class AttachmentsTests
-    Implements IDisposable
+    Inherits FormTests
 
     Private ReadOnly _Key As String = NewKey()
     Private ReadOnly _App As String = "AP"
-
-    Public Sub New()
-        LogIn()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.Cast(Of Form).ToList
-            f.Close()
-        Next
-        Pump(50)
-    End Sub
 
     Private Function Open(ParamArray docTypes() As String) As frmAttachments
         Dim form As New frmAttachments(TELTANORNetBase.TELTANORClass.UserName, 1, "Central", 25, Parms(_Key, docTypes), _App)
@@ -200,14 +188,11 @@ Public Class AttachmentsTests
         Dim docId = Cells(Grid(Open("REQ"), "grdMain"), "DocID")(1)
         DeleteOnServer(docId, _Key)
         LogIn("CLERK")
-        Try
-            Dim form = Open("REQ")
-            Assert.Equal({"kept"}, Cells(Grid(form, "grdMain"), "Description"))
-            Assert.False(form.tsbUnDelete.Visible)
-            Assert.False(Grid(form, "grdMain").Columns("Deleted").Visible)
-        Finally
-            LogIn()
-        End Try
+
+        Dim form = Open("REQ")
+        Assert.Equal({"kept"}, Cells(Grid(form, "grdMain"), "Description"))
+        Assert.False(form.tsbUnDelete.Visible)
+        Assert.False(Grid(form, "grdMain").Columns("Deleted").Visible)
     End Sub
 
     <Fact>

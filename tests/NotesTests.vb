@@ -6,20 +6,9 @@ Imports TELTANORNetRestClients.DTO.HRSPay.Hrrq
 
 ''' <summary>Edit Notes: the jobs of frmNotes.</summary>
 Public Class NotesTests
-    Implements IDisposable
+    Inherits FormTests
 
     Private ReadOnly _Reference As String = CStr(New Random().Next(1, 99999999))
-
-    Public Sub New()
-        LogIn()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.Cast(Of Form).ToList
-            f.Dispose()
-        Next
-        Pump(50)
-    End Sub
 
     Private Sub AddNote(ParamArray lines() As String)
         Dim reply As String = Nothing

@@ -3,20 +3,9 @@ Imports System.Text
 
 ''' <summary>The public calls: ModGlobal, GlobalAPICalls, frmProgress and the year rule.</summary>
 Public Class PublicCallsTests
-    Implements IDisposable
+    Inherits FormTests
 
     Private ReadOnly _Key As String = NewKey()
-
-    Public Sub New()
-        LogIn()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        LogIn()
-        For Each f In Application.OpenForms.Cast(Of Form).ToList
-            f.Dispose()
-        Next
-    End Sub
 
     <Fact>
     Public Sub GetAttachmentListGivesOneTableOfAllParameters()
@@ -66,8 +55,8 @@ Public Class PublicCallsTests
         progress.SetFormCaption("Loading attachments")
         progress.UpdateStatusPercent(40)
         progress.UpdateStatusPercent(140)
-        Dim clientCentre = host.PointToScreen(New Point(host.ClientSize.Width \ 2, host.ClientSize.Height \ 2))
-        Assert.InRange(progress.Left + progress.Width \ 2 - (clientCentre.X - host.ClientRectangle.Left), -(host.Width - host.ClientSize.Width), host.Width - host.ClientSize.Width)
+        Assert.InRange(progress.Left - host.Left, (host.ClientSize.Width - progress.Width) \ 2 - 1, (host.ClientSize.Width - progress.Width) \ 2 + 1)
+        Assert.InRange(progress.Top - host.Top, (host.ClientSize.Height - progress.Height) \ 2 - 1, (host.ClientSize.Height - progress.Height) \ 2 + 1)
         Assert.Equal("Loading attachments", progress.Text)
         Assert.Equal(40, progress.ProgressBar1.Value)
         Assert.Equal("40%", progress.Percent.Text)

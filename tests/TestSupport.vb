@@ -168,3 +168,21 @@ Public Module TestSupport
     End Sub
 
 End Module
+
+''' <summary>A test that opens forms: logged in as the example user, and nothing left open after it.</summary>
+Public MustInherit Class FormTests
+    Implements IDisposable
+
+    Public Sub New()
+        LogIn()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In Application.OpenForms.Cast(Of Form).ToList
+            f.Dispose()
+        Next
+        Pump(50)
+        LogIn()
+    End Sub
+
+End Class
