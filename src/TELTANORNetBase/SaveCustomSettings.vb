@@ -85,18 +85,22 @@ Namespace TELTANORNetBase
         End Function
 
         Friend Shared Function GetValue(ByVal settings As DataTable, ByVal key As String) As String
-            Dim found() As DataRow = settings.Select("Key = '" & key.Replace("'", "''") & "'")
-            Return If(found.Length = 0, Nothing, CStr(found(0)("Value")))
+            Dim found As DataRow = FindRow(settings, key)
+            Return If(found Is Nothing, Nothing, CStr(found("Value")))
         End Function
 
         Friend Shared Sub SetValue(ByVal settings As DataTable, ByVal key As String, ByVal value As String)
-            Dim found() As DataRow = settings.Select("Key = '" & key.Replace("'", "''") & "'")
-            If found.Length = 0 Then
+            Dim found As DataRow = FindRow(settings, key)
+            If found Is Nothing Then
                 settings.Rows.Add(key, value)
             Else
-                found(0)("Value") = value
+                found("Value") = value
             End If
         End Sub
+
+        Private Shared Function FindRow(ByVal settings As DataTable, ByVal key As String) As DataRow
+            Return settings.Rows.Cast(Of DataRow).FirstOrDefault(Function(row) CStr(row("Key")) = key)
+        End Function
 
         ''' <summary>Writes the settings last read and changed to the settings file.</summary>
         Public Shared Sub UpdateSettings()
