@@ -5,14 +5,16 @@ Namespace TELTANORNetBase
     Public Class TELTANORFormPrinter
 
         ''' <summary>
-        ''' Prints an image of the form, on a landscape page when asked and scaled down to fit the
+        ''' Prints an image of the form as it is on the screen, on a landscape page when asked and scaled down to fit the
         ''' page's margins when asked, through the print preview, where the user sends it to a printer.
         ''' </summary>
         Public Shared Sub PrintForm(ByVal theForm As Form, ByVal landscape As Boolean, ByVal fitToPage As Boolean)
             Using image As New Bitmap(theForm.Width, theForm.Height),
                   document As New PrintDocument(),
                   preview As New PrintPreviewDialog()
-                theForm.DrawToBitmap(image, New Rectangle(0, 0, image.Width, image.Height))
+                Using screen As Graphics = Graphics.FromImage(image)
+                    screen.CopyFromScreen(theForm.Location, Point.Empty, theForm.Size)
+                End Using
                 document.DocumentName = theForm.Text
                 document.DefaultPageSettings.Landscape = landscape
                 AddHandler document.PrintPage,
