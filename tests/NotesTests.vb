@@ -8,7 +8,7 @@ Imports TELTANORNetRestClients.DTO.HRSPay.Hrrq
 Public Class NotesTests
     Inherits FormTests
 
-    Private ReadOnly _Reference As String = CStr(New Random().Next(1, 99999999))
+    Private ReadOnly _Reference As String = NewKey()
 
     Private Sub AddNote(ParamArray lines() As String)
         Dim reply As String = Nothing
