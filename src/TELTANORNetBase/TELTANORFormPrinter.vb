@@ -5,8 +5,9 @@ Namespace TELTANORNetBase
     Public Class TELTANORFormPrinter
 
         ''' <summary>
-        ''' Prints an image of the form as it is on the screen, on a landscape page when asked and scaled down to fit the
-        ''' page's margins when asked, through the print preview, where the user sends it to a printer.
+        ''' Prints an image of the form as it is on the screen, on a landscape page when asked and
+        ''' scaled down to fit the page's margins when asked, through the print preview, where the
+        ''' user sends it to a printer.
         ''' </summary>
         Public Shared Sub PrintForm(ByVal theForm As Form, ByVal landscape As Boolean, ByVal fitToPage As Boolean)
             Using image As New Bitmap(theForm.Width, theForm.Height),
