@@ -84,10 +84,6 @@ Public Module TestSupport
         gridView.CurrentCell = row.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
     End Sub
 
-    Public Function Item(ByVal form As Form, ByVal fieldName As String) As Object
-        Return form.GetType.GetField("_" & fieldName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(form)
-    End Function
-
     ''' <summary>One answer to a dialog: which form it takes, and what the user does there.</summary>
     Public Class DialogStep
         Public Match As Func(Of Form, Boolean)
