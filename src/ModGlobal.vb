@@ -111,9 +111,8 @@ Public Module ModGlobal
             End If
             ' Overwrites any earlier copy with the same docId and file type.
             File.WriteAllBytes(fileName, byteData)
-            ' URL attachments are started through Process.Start, which shows its errors to the
-            ' user. Other types go to ShellExecute, which reports failure only in its return
-            ' value.
+            ' URL attachments are started through Process.Start, other types through
+            ' ShellExecute; a failure of either is shown to the user.
             If strFileType.Trim = "URL" Then
                 Try
                     Process.Start(fileName)
@@ -123,7 +122,10 @@ Public Module ModGlobal
             Else
                 Dim hwnd As Integer
                 hwnd = ShellExecuteA(intHandle, "open", fileName, "", "", 1)
+                If hwnd <= 32 Then MsgBox("The attachment could not be opened.", , "Attachments")
             End If
+        Else
+            MsgBox(strerrmsg, , "Attachments")
         End If
 
         Return Nothing

@@ -93,10 +93,10 @@ Public Class frmAttachments
         Dim lstresults As List(Of DTO.SysCtl.UserSecs.UserSecDto) = Nothing
         Dim webSyncCallsUserSec As New WebApiSyncCalls(Of DTO.SysCtl.UserSecs.UserSecDto)
         webSyncCallsUserSec.GetListFromQuery("/UserSecs/ReadSecurity", lstresults, strError, userrequest)
-        _holdUsersecs = lstresults
+        _holdUsersecs = If(lstresults, New List(Of DTO.SysCtl.UserSecs.UserSecDto))
 
-        holdusersecdto = lstresults.Find(Function(c) c.UserSecId = "ATCHSU")
-        usersecAtchSU.SetUsersec(holdusersecdto.UserSecParm.PadRight(60, " "))
+        holdusersecdto = _holdUsersecs.Find(Function(c) c.UserSecId = "ATCHSU")
+        If holdusersecdto IsNot Nothing Then usersecAtchSU.SetUsersec(holdusersecdto.UserSecParm.PadRight(60, " "))
 
         _SU = usersecAtchSU.CanSeeDeletedAttachments
 
@@ -150,6 +150,7 @@ Public Class frmAttachments
                 End If
             Next
         End If
+        If _addattchparmsvalid.Count = 0 Then _addattchparmsvalid = Nothing
 
     End Sub
 
@@ -397,8 +398,11 @@ Public Class frmAttachments
                 End Try
             Else
                 Dim RetVal As Int32 = ShellExecuteA(Me.Handle, "open", filepath, "", "", 1)
+                If RetVal <= 32 Then MsgBox("The attachment could not be opened.", MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "Attachments")
                 Exit Sub
             End If
+        Else
+            MsgBox(strError, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "Attachments")
         End If
 
     End Sub
@@ -561,6 +565,7 @@ Public Class frmAttachments
     Private Sub FormatMainGrid()
         With grdMain
 
+            .Columns.Clear()
             .AutoGenerateColumns = False
             .AutoTabInReadOnlyCell = True
             .GridFont = New System.Drawing.Font("Courier New", 9, FontStyle.Regular, GraphicsUnit.Point, 0)
@@ -740,6 +745,11 @@ Public Class frmAttachments
             tsbImport.Enabled = True
             mnuURL.Enabled = True
             tsbURL.Enabled = True
+        Else
+            mnuImport.Enabled = False
+            tsbImport.Enabled = False
+            mnuURL.Enabled = False
+            tsbURL.Enabled = False
         End If
         If _SU Then
             mnuUnDelete.Visible = True
@@ -769,6 +779,8 @@ Public Class frmAttachments
                     tsbDelete.Enabled = False
                     mnuChangeDesc.Enabled = False
                     tsbChangeDesc.Enabled = False
+                    mnuChangeURL.Enabled = False
+                    tsbChangeURL.Enabled = False
                 Else
                     If _SU AndAlso grdMain.GetCellValue(12, grdMain.GetCurrentRow).ToString.Trim = "Y" Then
                         mnuUnDelete.Enabled = True

@@ -241,6 +241,7 @@ Public Class frmNotes
             grdPrintGrid.OutputGrid()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Edit Notes", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -258,6 +259,7 @@ Public Class frmNotes
             grdPrintGrid.OutputGrid()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Edit Notes", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -358,7 +360,8 @@ Public Class frmNotes
         Try
 
             ' SaveData clears _IsProcessing before it returns, so this loop normally ends at once.
-            ' LoadData then clears the note box and refetches the list so the new note shows.
+            ' After a confirmed save LoadData clears the note box and refetches the list so the new
+            ' note shows; on failure the typed note stays with the status message shown.
             _IsProcessing = True
             Me.Cursor = Cursors.WaitCursor
             SaveData()
@@ -366,7 +369,9 @@ Public Class frmNotes
                 System.Windows.Forms.Application.DoEvents()
             Loop
 
-            LoadData()
+            If (_AddSuccessful) Then
+                LoadData()
+            End If
 
         Catch ex As Exception
         Finally
@@ -850,7 +855,8 @@ Public Class frmNotes
         Dim strTitle As String = "View Notes for " & Me.Type & " Transactions"
         ' The window title is reset on every repaint of the message panel.
         Me.Text = strTitle
-
+        objSolidBrushBackColor.Dispose()
+        objSolidBrushForeColor.Dispose()
 
     End Sub
 
@@ -1003,10 +1009,9 @@ Public Class frmNotes
                         .Item(0, .RowCount - 1).Value = dRow("Type").ToString
                         .Item(1, .RowCount - 1).Value = dRow("Ref").ToString
                         ' The print grid gets formatted strings rather than DateTime values. A row
-                        ' with no date or time fails to convert here, and the Catch swallows that
-                        ' failure.
-                        .Item(2, .RowCount - 1).Value = CDate(dRow("Date").ToString).ToString("MM/dd/yyyy")
-                        .Item(3, .RowCount - 1).Value = CDate(dRow("Time").ToString).ToString("T")
+                        ' with no date or time gets a blank one.
+                        .Item(2, .RowCount - 1).Value = If(IsDBNull(dRow("Date")), "", CDate(dRow("Date").ToString).ToString("MM/dd/yyyy"))
+                        .Item(3, .RowCount - 1).Value = If(IsDBNull(dRow("Time")), "", CDate(dRow("Time").ToString).ToString("T"))
                         .Item(4, .RowCount - 1).Value = dRow("User").ToString
                         .Item(5, .RowCount - 1).Value = CInt(dRow("Odometer").ToString)
                         .Item(6, .RowCount - 1).Value = dRow("NoteText").ToString
@@ -1045,8 +1050,8 @@ Public Class frmNotes
                 .AddRow()
                 .Item(0, .RowCount - 1).Value = dRow("Type").ToString
                 .Item(1, .RowCount - 1).Value = dRow("Ref").ToString
-                .Item(2, .RowCount - 1).Value = CDate(dRow("Date").ToString).ToString("MM/dd/yyyy")
-                .Item(3, .RowCount - 1).Value = CDate(dRow("Time").ToString).ToString("T")
+                .Item(2, .RowCount - 1).Value = If(IsDBNull(dRow("Date")), "", CDate(dRow("Date").ToString).ToString("MM/dd/yyyy"))
+                .Item(3, .RowCount - 1).Value = If(IsDBNull(dRow("Time")), "", CDate(dRow("Time").ToString).ToString("T"))
                 .Item(4, .RowCount - 1).Value = dRow("User").ToString
                 .Item(5, .RowCount - 1).Value = CInt(dRow("Odometer").ToString)
                 .Item(6, .RowCount - 1).Value = dRow("NoteText").ToString

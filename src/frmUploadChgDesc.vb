@@ -118,8 +118,8 @@ Public Class frmUploadChgDesc
             ' On failure strError carries the message shown to the user, and the form stays open.
             If oWebApiCalls.UpDateSingleRecord("/Attachments/UpdateDescriptionAttachmentDataQCC",
                                                Nothing, strError, TheDTO) Then
-                ' Handlers receive the text as typed, not the trimmed value that was sent.
-                RaiseEvent DescriptionChanged(txtDesc.Text)
+                ' Handlers receive the trimmed value that was sent.
+                RaiseEvent DescriptionChanged(txtDesc.Text.Trim)
                 Me.Enabled = True
                 Me.Close()
             Else
@@ -127,7 +127,7 @@ Public Class frmUploadChgDesc
                 MsgBox(strError, MsgBoxStyle.OkOnly, "Upload Attachment")
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Upload Attachment")
         Finally
             Me.Enabled = True
         End Try

@@ -356,8 +356,7 @@ Public Class frmUploadFileChange
             Dim mybyteArray As Byte() = Nothing
             Dim webdao = New TELTANORNetRestClients.WebApiSyncCalls(Of Byte())()
 
-            ' If the call returns False, the boxes stay empty and no message is shown; strError is
-            ' not displayed.
+            ' If the call returns False, the boxes stay empty and strError is shown.
             If webdao.GetSingleRecordAsByteArray($"/Attachments/RetrieveAttachmentData/{Me._DocNum}/{Me._DocKey}", mybyteArray, strError) Then
 
                 ' On .NET Framework, Encoding.Default is the machine's ANSI code page, so
@@ -375,9 +374,12 @@ Public Class frmUploadFileChange
                 ' Setting Text above raises TextChanged, which marks the form dirty; the flag is
                 ' cleared here so it reflects only the user's later edits.
                 Me._booDirty = False
+            Else
+                MsgBox(strError, MsgBoxStyle.OkOnly, "Upload Attachment")
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Upload Attachment")
         End Try
     End Sub
 
@@ -420,8 +422,8 @@ Public Class frmUploadFileChange
 
             Dim changeURLData As New AttachmentsURLChangeDto
 
-            ' A non-numeric document number throws here; the empty Catch below swallows it, so
-            ' nothing is saved and no message is shown. _DocKey is not sent with the update.
+            ' A non-numeric document number throws here; the Catch below shows the message and
+            ' nothing is saved. _DocKey is not sent with the update.
             changeURLData.DocId = CInt(Me._DocNum)
             changeURLData.Description = Me.txtDesc.Text.Trim
             changeURLData.Reference = Me.txtURL.Text.Trim
@@ -445,7 +447,7 @@ Public Class frmUploadFileChange
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Upload Attachment")
         Finally
             Me.Enabled = True
         End Try

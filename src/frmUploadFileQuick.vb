@@ -526,9 +526,8 @@ Public Class frmUploadFileQuick
         End Try
         Dim HoldAttachmentFile As Byte()
         Try
-            ' If no file-type row is selected SelectedValue is Nothing, ToString throws, and the
-            ' outer catch ends the save without a message.
-            If cboFileType.SelectedValue.ToString.Trim = "" Then
+            ' No file-type row selected (SelectedValue is Nothing) counts as no file type.
+            If cboFileType.SelectedValue Is Nothing OrElse cboFileType.SelectedValue.ToString.Trim = "" Then
                 MsgBox("A file type must be selected.", MsgBoxStyle.OkOnly, "Upload File")
                 Exit Sub
             End If
@@ -546,8 +545,8 @@ Public Class frmUploadFileQuick
             pUploadData.Description = txtDesc.Text
 
 
-            ' A district that is not numeric makes CInt throw, ending the save silently through
-            ' the outer catch.
+            ' A district that is not numeric makes CInt throw; the outer catch shows the message
+            ' and ends the save.
             pUploadData.DiNo = CInt(_District)
             pUploadData.DocType = cboDocType.SelectedValue.ToString
             pUploadData.YrNo = CInt(getFullYear(_Year))
@@ -563,17 +562,17 @@ Public Class frmUploadFileQuick
             ' In file mode the raw bytes read by ImportFile are sent unchanged.
             pUploadData.AttachmentFile = _holdbytearray
             If _URLMode Then
-                ' The URL text is encoded as UTF-16 little-endian, two bytes per character, and
-                ' the loop below keeps only the non-zero bytes. For plain ASCII this leaves one
-                ' byte per character: "ab" gives 61 00 62 00, which becomes 61 62.
-                pUploadData.AttachmentFile = System.Text.Encoding.Unicode.GetBytes(txtURL.Text.ToString)
+                ' The URL text is encoded in the machine's default code page, the one Change
+                ' Reference reads it back with, and the loop below drops any zero bytes. For
+                ' plain ASCII this is one byte per character: "ab" gives 61 62.
+                pUploadData.AttachmentFile = System.Text.Encoding.Default.GetBytes(txtURL.Text.ToString)
                 ' Starting with a one-element array means text with no non-zero bytes is sent as a
                 ' single zero byte rather than an empty array.
                 ReDim Preserve HoldAttachmentFile(0)
                 Dim i As Integer = 0
                 For x As Integer = 0 To pUploadData.AttachmentFile.Length - 1
                     ' Comparing a Byte with Nothing compares it with 0, so this test drops every
-                    ' zero byte wherever it falls, not only the high halves of characters.
+                    ' zero byte wherever it falls.
                     If Not pUploadData.AttachmentFile(x) = Nothing Then
                         ReDim Preserve HoldAttachmentFile(i)
                         HoldAttachmentFile(i) = pUploadData.AttachmentFile(x)
@@ -599,7 +598,7 @@ Public Class frmUploadFileQuick
                 MsgBox(rejectReason, MsgBoxStyle.OkOnly, "Upload Attachment")
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Upload Attachment")
             Exit Sub
         Finally
             Enabled = True
@@ -647,6 +646,7 @@ Public Class frmUploadFileQuick
                         MsgBox("The file length exceeds the maximum allowed size.", MsgBoxStyle.OkOnly, "Upload Attachment")
                         ' Leaving here skips the read, so _holdFileString stays blank from the
                         ' reset above and Save remains disabled.
+                        inputFile.Close()
                         Exit Try
 
                     End If

@@ -86,6 +86,20 @@ Public Class AttachmentsTests
     End Sub
 
     <Fact>
+    Public Sub UploadOfAFileOfNoListedTypeAsksForAFileType()
+        Dim fileName = Path.Combine(DataFolder, "figures.csv")
+        File.WriteAllText(fileName, "1,2")
+        Dim form = Open("REQ")
+        Dim message As String = Nothing
+
+        Expect(AnswerFileDialog(fileName), Answer(Of frmUploadFileQuick)(Sub(f) f.tsbSave.PerformClick()),
+               AnswerMessage("OK", Sub(caption, text) message = text), Answer(Of frmUploadFileQuick)(Sub(f) f.Close()))
+        form.tsbImport.PerformClick()
+        Assert.Equal("A file type must be selected.", message)
+        Assert.Equal(0, Grid(form, "grdMain").RowCount)
+    End Sub
+
+    <Fact>
     Public Sub AttachReferenceKeepsTheAddressAsAnInternetShortcut()
         Dim form = Open("REQ")
 
@@ -208,6 +222,21 @@ Public Class AttachmentsTests
         form.tsbURL.PerformClick()
         Assert.Equal({"payment"}, Cells(Grid(form, "grdMain"), "Description"))
         Assert.Equal({"REQ", "PO"}, offered)
+    End Sub
+
+    <Fact>
+    Public Sub UserWithoutFullAccessOnlyViewsAndUserWithoutSecurityRowsStillOpensTheForm()
+        Upload(_App, "PO", _Key, "URL", "link", Encoding.ASCII.GetBytes("https://po.example/x"))
+        LogIn("CLERK")
+        Dim form = Open("PO")
+        SelectRow(Grid(form, "grdMain"), "Description", "link")
+        Assert.Equal({False, False, False, False, False}, {form.tsbImport.Enabled, form.tsbURL.Enabled, form.tsbDelete.Enabled, form.tsbChangeDesc.Enabled, form.tsbChangeURL.Enabled})
+        form.Close()
+
+        LogIn("NOBODY")
+        form = Open("PO")
+        Assert.Equal(0, Grid(form, "grdMain").RowCount)
+        Assert.False(form.tsbUnDelete.Visible)
     End Sub
 
     <Fact>

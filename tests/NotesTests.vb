@@ -74,6 +74,10 @@ Public Class NotesTests
         Dim words = "The budget review meeting moved to Thursday at ten o'clock in room 4B"
 
         form.txtNote.Text = words
+        Globals.GlobalAPICalls.SetBaseUrl(TELTANORNetBase.TELTANORClass.WEBAPIURL & "/closed", "EXAMPLE")
+        form.tsbSave.PerformClick()
+        Assert.Equal(words, form.txtNote.Text)
+        LogIn()
         form.tsbSave.PerformClick()
         Assert.Equal({"The budget review meeting moved to Thursday at ten o'clock ", "in room 4B"}, SavedLines())
         Assert.Equal("Note added", form.tslStatus.Text)
