@@ -284,7 +284,7 @@ Partial Class frmNotes
         Me.txtNote.AssociateLabelAutoSize = False
         Me.txtNote.AssociateLabelHighlightOnFocus = False
         Me.txtNote.AssociateLabelPadding = 0
-        Me.txtNote.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.CaptionToLeft
+        Me.txtNote.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.Left
         Me.txtNote.AssociateLabelText = Nothing
         Me.txtNote.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtNote.BackColorOnFocus = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))

@@ -779,8 +779,8 @@ Public Class frmNotes
 
     Private Sub EnableDisableFields()
 
-        ' A mode value of 0 makes the form read-only: saving and the note box are disabled.
-        If Mode = 0 Then
+        ' View mode makes the form read-only: saving and the note box are disabled.
+        If Mode = DATA_FORM_MODE.View Then
 
             mnuSave.Enabled = False
             tsbSave.Enabled = False
@@ -865,7 +865,7 @@ Public Class frmNotes
         _SSManager = New TELTANORNetBase.TELTANORStatusStripManager(Me)
         ' Mode is already set by the constructor, so the status strips are built for the right
         ' mode.
-        _SSManager.SetUpStatusStrips(True, True, True, False, True, True, True, True, True, 1, Mode)
+        _SSManager.SetUpStatusStrips(True, True, True, False, True, True, True, True, True, TELTANORStatusStripMode.Standard, Mode)
         _tslEmployee = _SSManager.MessagePanel
         AddHandler _tslEmployee.Paint, AddressOf Me.PaintMessagePanel
 

@@ -76,7 +76,7 @@ Partial Class frmUploadChgDesc
         Me.txtDesc.BackColorOnFocus = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtDesc.BackColorOnUnEditable = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(250, Byte), Integer), CType(CType(205, Byte), Integer))
         Me.txtDesc.ChangeBackColorOnFocus = True
-        Me.txtDesc.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.Any
+        Me.txtDesc.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.AllCharacters
         Me.txtDesc.Editable = True
         Me.txtDesc.EnforceLowerCase = False
         Me.txtDesc.EnforceNormalCase = False

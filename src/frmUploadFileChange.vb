@@ -55,7 +55,7 @@ Public Class frmUploadFileChange
                 ' _SSManager is Nothing until the Load event creates it, so setting Mode before
                 ' the form is shown would fail here; the empty Catch ignores that.
                 Me._SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True,
-                                                    TELTANOREnumerations.TELTANORStatusStripMode.lblMesage,
+                                                    TELTANOREnumerations.TELTANORStatusStripMode.Message,
                                                     Me.Mode)
             Catch ex As Exception
 
@@ -78,7 +78,7 @@ Public Class frmUploadFileChange
         Me._SSManager = New TELTANORStatusStripManager(Me)
 
         Me._SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True,
-                                                    TELTANOREnumerations.TELTANORStatusStripMode.lblMesage,
+                                                    TELTANOREnumerations.TELTANORStatusStripMode.Message,
                                                     Me.Mode)
 
 

@@ -71,13 +71,13 @@ Partial Class frmUploadFileQuick
         Me.txtURL.AssociateLabelAutoSize = False
         Me.txtURL.AssociateLabelHighlightOnFocus = False
         Me.txtURL.AssociateLabelPadding = 0
-        Me.txtURL.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.QSSCAP_Top
+        Me.txtURL.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.Top
         Me.txtURL.AssociateLabelText = Nothing
         Me.txtURL.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtURL.BackColorOnFocus = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtURL.BackColorOnUnEditable = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(250, Byte), Integer), CType(CType(205, Byte), Integer))
         Me.txtURL.ChangeBackColorOnFocus = True
-        Me.txtURL.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.QSSTEXT_Unrestricted
+        Me.txtURL.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.AllCharacters
         Me.txtURL.Editable = True
         Me.txtURL.EnforceLowerCase = False
         Me.txtURL.EnforceNormalCase = False
@@ -98,7 +98,7 @@ Partial Class frmUploadFileQuick
         Me.cboDocType.AssociateLabelAutoSize = False
         Me.cboDocType.AssociateLabelHighlightOnFocus = False
         Me.cboDocType.AssociateLabelPadding = 0
-        Me.cboDocType.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.QSSCAP_Top
+        Me.cboDocType.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.Top
         Me.cboDocType.AssociateLabelText = Nothing
         Me.cboDocType.AutoCompleteMode = System.Windows.Forms.AutoCompleteMode.Append
         Me.cboDocType.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.ListItems
@@ -110,7 +110,7 @@ Partial Class frmUploadFileQuick
         Me.cboDocType.Font = New System.Drawing.Font("Courier New", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cboDocType.FormattingEnabled = True
         Me.cboDocType.GrowOnGotFocus = False
-        Me.cboDocType.GrowToFit = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORControlGrowToFitSpecs.QSSCGTF_NoGrowFit
+        Me.cboDocType.GrowToFit = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORControlGrowToFitSpecs.None
         Me.cboDocType.HasAssociateLabel = False
         Me.cboDocType.IsMasterFile = False
         Me.cboDocType.Location = New System.Drawing.Point(123, 69)
@@ -134,7 +134,7 @@ Partial Class frmUploadFileQuick
         Me.cboFileType.AssociateLabelAutoSize = False
         Me.cboFileType.AssociateLabelHighlightOnFocus = False
         Me.cboFileType.AssociateLabelPadding = 0
-        Me.cboFileType.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.QSSCAP_Top
+        Me.cboFileType.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.Top
         Me.cboFileType.AssociateLabelText = Nothing
         Me.cboFileType.AutoCompleteMode = System.Windows.Forms.AutoCompleteMode.Append
         Me.cboFileType.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.ListItems
@@ -146,7 +146,7 @@ Partial Class frmUploadFileQuick
         Me.cboFileType.Font = New System.Drawing.Font("Courier New", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cboFileType.FormattingEnabled = True
         Me.cboFileType.GrowOnGotFocus = False
-        Me.cboFileType.GrowToFit = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORControlGrowToFitSpecs.QSSCGTF_NoGrowFit
+        Me.cboFileType.GrowToFit = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORControlGrowToFitSpecs.None
         Me.cboFileType.HasAssociateLabel = False
         Me.cboFileType.IsMasterFile = False
         Me.cboFileType.Location = New System.Drawing.Point(123, 41)
@@ -235,13 +235,13 @@ Partial Class frmUploadFileQuick
         Me.txtDesc.AssociateLabelAutoSize = False
         Me.txtDesc.AssociateLabelHighlightOnFocus = False
         Me.txtDesc.AssociateLabelPadding = 0
-        Me.txtDesc.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.QSSCAP_Top
+        Me.txtDesc.AssociateLabelPosition = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORCaptionlabelPosition.Top
         Me.txtDesc.AssociateLabelText = Nothing
         Me.txtDesc.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtDesc.BackColorOnFocus = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
         Me.txtDesc.BackColorOnUnEditable = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(250, Byte), Integer), CType(CType(205, Byte), Integer))
         Me.txtDesc.ChangeBackColorOnFocus = True
-        Me.txtDesc.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.QSSTEXT_Unrestricted
+        Me.txtDesc.ContentSpec = LorroZo.ConstantsAndStructures.TELTANOREnumerations.TELTANORTextSpec.AllCharacters
         Me.txtDesc.Editable = True
         Me.txtDesc.EnforceLowerCase = False
         Me.txtDesc.EnforceNormalCase = False

@@ -68,7 +68,7 @@ Public Class frmUploadFileQuick
             Try
                 ' Mode can be set before Load creates _SSManager; the empty catch absorbs that
                 ' failure so the setter still stores the value and refreshes the fields.
-                _SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True, ConstantsAndStructures.TELTANOREnumerations.TELTANORStatusStripMode.QSSSS_Display, Mode)
+                _SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True, ConstantsAndStructures.TELTANOREnumerations.TELTANORStatusStripMode.Standard, Mode)
             Catch ex As Exception
 
             End Try
@@ -90,7 +90,7 @@ Public Class frmUploadFileQuick
         LoadDropdowns()
         Call setupFormCaption()
         _SSManager = New TELTANORNetBase.TELTANORStatusStripManager(Me)
-        _SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True, ConstantsAndStructures.TELTANOREnumerations.TELTANORStatusStripMode.QSSSS_Display, Mode)
+        _SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True, ConstantsAndStructures.TELTANOREnumerations.TELTANORStatusStripMode.Standard, Mode)
         LoadSettings()
         EnableDisableFields()
         If _URLMode = True Then
