@@ -28,8 +28,7 @@ Public Class GlobalAPICalls
         ' configured; the comparisons are made after trimming and ignore case.
         If trimUrl.Length < 1 Or trimUrl.ToLower = "https://webapi-ms.example/api" Or trimUrl.ToLower = "not set" Then
             MessageBox.Show("Failed login to the API, Please contact your IT staff if you feel this is an error.  " & vbCrLf & "WEBAPIURL: " & trimUrl)
-            ' Nothing converts to False for a Boolean return.
-            Return Nothing
+            Return False
         End If
         ' Only while a debugger is attached can the user redirect calls to a local instance.
         If System.Diagnostics.Debugger.IsAttached Then
@@ -43,7 +42,7 @@ Public Class GlobalAPICalls
             Globals.GlobalAPICalls.SetBaseUrl(trimUrl, TELTANORNetBase.TELTANORClass.UserName)
         Catch ex As Exception
             MessageBox.Show("Failed login to the API, Please contact your IT staff if you feel this is an error. " & vbCrLf & vbCrLf & "Exception: " & ex.Message)
-            Return Nothing
+            Return False
         End Try
 
         Return True

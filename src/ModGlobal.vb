@@ -92,18 +92,14 @@ Public Module ModGlobal
     ''' </summary>
     Public Function DisplaySelectedFile(ByVal intHandle As IntPtr, docId As String, docKey As String, docType As String, fileType As String) As String
 
-        Dim strDocId = docId
-        Dim strDocKey = docKey
-        Dim strFileType = fileType
-
         Dim byteData As Byte() = Nothing
         Dim strerrmsg = ""
 
         Dim webApi As New TELTANORNetRestClients.WebApiSyncCalls(Of Byte())
 
-        If webApi.GetSingleRecordAsByteArray($"/Attachments/RetrieveAttachmentData/{strDocId}/{strDocKey}", byteData, strerrmsg) Then
+        If webApi.GetSingleRecordAsByteArray($"/Attachments/RetrieveAttachmentData/{docId}/{docKey}", byteData, strerrmsg) Then
             Dim tempDir = Path.GetFullPath(TELTANORNetBase.TELTANORGlobal.TELTANORPathDataQCCUser & "\temp\")
-            Dim fileName = TELTANORNetBase.TELTANORGlobal.TELTANORPathDataQCCUser & "\temp\" & strDocId & "." & strFileType
+            Dim fileName = TELTANORNetBase.TELTANORGlobal.TELTANORPathDataQCCUser & "\temp\" & docId & "." & fileType
             ' The resolved path must stay inside the temp folder. A docId such as "..\x" would
             ' resolve outside it, so in that case nothing is written or opened.
             If Not Path.GetFullPath(fileName).StartsWith(tempDir, StringComparison.OrdinalIgnoreCase) Then
@@ -113,7 +109,7 @@ Public Module ModGlobal
             File.WriteAllBytes(fileName, byteData)
             ' URL attachments are started through Process.Start, other types through
             ' ShellExecute; a failure of either is shown to the user.
-            If strFileType.Trim = "URL" Then
+            If fileType.Trim = "URL" Then
                 Try
                     Process.Start(fileName)
                 Catch ex As Exception

@@ -381,7 +381,7 @@ Public Class frmAttachments
 
         Dim docid As String = grdMain("DocID", rowIdx).Value.ToString
         Dim key As String = grdMain("Key", rowIdx).Value.ToString
-        Dim docType As String = CStr(grdMain.GetCellValue(5, rowIdx)).ToString
+        Dim docType As String = CStr(grdMain.GetCellValue(5, rowIdx))
         Dim bits() As Byte = Nothing
         Dim strError As String = ""
         Dim webSyncCallGetImage As New WebApiSyncCalls(Of Byte())
@@ -865,9 +865,9 @@ Public Class frmAttachments
 
     Private Sub setupFormCaption()
         Try
-            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Manage Attachments", CStr(TELTANORNetBase.TELTANORClass.UserDiNo + " - " + _DistrictName), "TELTANOR/OASIS")
+            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Manage Attachments", TELTANORNetBase.TELTANORClass.UserDiNo + " - " + _DistrictName, "TELTANOR/OASIS")
         Catch ex As Exception
-            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Manage Attachments", CStr(TELTANORNetBase.TELTANORClass.UserDiNo + " - " + "NO NAME"), "TELTANOR/OASIS")
+            TELTANORNetBase.CoreRoutines.SetupFormCaption(Me, "Manage Attachments", TELTANORNetBase.TELTANORClass.UserDiNo + " - " + "NO NAME", "TELTANOR/OASIS")
         End Try
     End Sub
 

@@ -80,7 +80,7 @@ Public Class frmNotes
         End Get
         Set(ByVal value As ConstantsAndStructures.TELTANOREnumerations.DATA_FORM_MODE)
             _Mode = value
-            SetFormMode((value))
+            SetFormMode(value)
         End Set
     End Property
 
@@ -807,10 +807,8 @@ Public Class frmNotes
 
     Private Sub PaintMessagePanel(ByVal sender As Object, ByVal e As PaintEventArgs)
 
-        Dim objcolorBackColor As Color = Color.LightBlue
-        Dim objSolidBrushBackColor As New SolidBrush(objcolorBackColor)
-        Dim objColorForeColor As Color = Color.Black
-        Dim objSolidBrushForeColor As New SolidBrush(objColorForeColor)
+        Dim objSolidBrushBackColor As New SolidBrush(Color.LightBlue)
+        Dim objSolidBrushForeColor As New SolidBrush(Color.Black)
         Dim panelRectangle As Rectangle
 
 
@@ -852,9 +850,8 @@ Public Class frmNotes
 
         e.Graphics.DrawString(str4, _tslEmployee.Font, objSolidBrushForeColor, x, (panelRectangle.Height - s4.Height) / 2)
 
-        Dim strTitle As String = "View Notes for " & Me.Type & " Transactions"
         ' The window title is reset on every repaint of the message panel.
-        Me.Text = strTitle
+        Me.Text = "View Notes for " & Me.Type & " Transactions"
         objSolidBrushBackColor.Dispose()
         objSolidBrushForeColor.Dispose()
 

@@ -54,7 +54,7 @@ Public Class frmUploadChgDesc
     Private Sub frmUploadChgDesc_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         SetupIcons()
         setupFormCaption()
-        _SSManager = New TELTANORNetBase.TELTANORStatusStripManager(CType(Me, System.Windows.Forms.Form))
+        _SSManager = New TELTANORNetBase.TELTANORStatusStripManager(Me)
         _SSManager.SetUpStatusStrips(True, True, True, True, False, True, True, True, True, TELTANOREnumerations.TELTANORStatusStripMode.Standard,
                                      Mode)
         LoadSettings()
@@ -93,11 +93,11 @@ Public Class frmUploadChgDesc
     End Sub
 
     Private Sub SaveSettings()
-        SaveFormSettings(CType(Me, System.Windows.Forms.Form), "")
+        SaveFormSettings(Me, "")
     End Sub
 
     Private Sub LoadSettings()
-        LoadFormSettings(CType(Me, System.Windows.Forms.Form), 524, 202, "")
+        LoadFormSettings(Me, 524, 202, "")
     End Sub
 
     Private Sub SaveData()
@@ -151,11 +151,11 @@ Public Class frmUploadChgDesc
 
     Private Sub setupFormCaption()
         Try
-            CoreRoutines.SetupFormCaption(CType(Me, System.Windows.Forms.Form), "Change Description", _
+            CoreRoutines.SetupFormCaption(Me, "Change Description", _
                          TELTANORClass.UserDiNo & " - " & _DistrictName, "TELTANOR/OASIS")
         Catch ex As Exception
             ' If building the full caption throws, the district name is replaced with NO NAME.
-            CoreRoutines.SetupFormCaption(CType(Me, System.Windows.Forms.Form), "Change Description", _
+            CoreRoutines.SetupFormCaption(Me, "Change Description", _
                          TELTANORClass.UserDiNo & " - NO NAME", "TELTANOR/OASIS")
         End Try
     End Sub

@@ -345,8 +345,7 @@ Public Class frmUploadFileChange
     End Sub
     Private Sub SaveSettings()
         'Saves user preferences
-        Dim theForm As Form = Me
-        LorroZo.TELTANORNetBase.SaveCustomSettings.SaveFormSettings(theForm, "")
+        LorroZo.TELTANORNetBase.SaveCustomSettings.SaveFormSettings(Me, "")
     End Sub
 
     Private Sub LoadData()
@@ -397,8 +396,7 @@ Public Class frmUploadFileChange
         FORM_H = 275
 
         'Loads user preferences
-        Dim theForm As Form = Me
-        LorroZo.TELTANORNetBase.SaveCustomSettings.LoadFormSettings(theForm, FORM_W, FORM_H, "")
+        LorroZo.TELTANORNetBase.SaveCustomSettings.LoadFormSettings(Me, FORM_W, FORM_H, "")
     End Sub
 
     Private Sub SaveData()

@@ -134,7 +134,7 @@ Public Class frmUploadFileQuick
     ''' In reference mode the typed text itself becomes the gate string that enables Save.
     ''' </summary>
     Private Sub txtURL_TextChanged(sender As Object, e As EventArgs) Handles txtURL.TextChanged
-        _holdFileString = txtURL.Text.ToString
+        _holdFileString = txtURL.Text
         EnableDisableFields()
     End Sub
 
@@ -511,7 +511,7 @@ Public Class frmUploadFileQuick
     End Sub
 
     Private Sub LoadSettings()
-        SaveCustomSettings.LoadFormSettings(Me, 626 * (96 / 96), 298 * (96 / 96), "")
+        SaveCustomSettings.LoadFormSettings(Me, 626, 298, "")
     End Sub
 
     Private Sub SaveData()
@@ -565,7 +565,7 @@ Public Class frmUploadFileQuick
                 ' The URL text is encoded in the machine's default code page, the one Change
                 ' Reference reads it back with, and the loop below drops any zero bytes. For
                 ' plain ASCII this is one byte per character: "ab" gives 61 62.
-                pUploadData.AttachmentFile = System.Text.Encoding.Default.GetBytes(txtURL.Text.ToString)
+                pUploadData.AttachmentFile = System.Text.Encoding.Default.GetBytes(txtURL.Text)
                 ' Starting with a one-element array means text with no non-zero bytes is sent as a
                 ' single zero byte rather than an empty array.
                 ReDim Preserve HoldAttachmentFile(0)
