@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.IO.DirectoryInfo
 Imports LorroZo.GUI
 Imports LorroZo.TELTANORNetBase
-Imports LorroZo.TELTANORNetDatabases
 Imports LorroZo.ConstantsAndStructures
 Imports TELTANORNetRestClients
 Imports TELTANORNetRestClients.UserSecs

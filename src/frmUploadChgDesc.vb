@@ -2,7 +2,6 @@ Imports LorroZo.TELTANORNetBase
 Imports LorroZo.ConstantsAndStructures
 Imports TELTANORNetRestClients.DTO.SysCtl.Attachments
 Imports TELTANORNetRestClients
-Imports LorroZo.TELTANORNetBase.cDoubleOperations
 
 ''' <summary>
 ''' Edits the description of one attachment, identified by the document ID given to the constructor.
