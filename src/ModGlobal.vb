@@ -49,13 +49,13 @@ Public Module ModGlobal
             .Columns.Add("gDistrict", Type.GetType("System.String"))
             .Columns.Add("gDeleted", Type.GetType("System.String"))
         End With
-        For Each items As AttachmemtParms In attchparms
+        For Each attparam As AttachmemtParms In attchparms
             Dim objRestSearch As New TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsListRequestDto
             objRestSearch.AppId = strholdDocAPP
             objRestSearch.DiNo = intDiNo
             objRestSearch.User = userid
-            objRestSearch.DocType = items.DocType
-            objRestSearch.Key = items.DocRef
+            objRestSearch.DocType = attparam.DocType
+            objRestSearch.Key = attparam.DocRef
             objRestSearch.YrNo = CInt(getFullYear(CStr(intYear)))
             Dim strErrorMessage = ""
             Dim lstResult As List(Of TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsListDto) = Nothing
@@ -64,21 +64,21 @@ Public Module ModGlobal
             ' A failed request leaves lstResult Nothing, so that entry adds no rows and the
             ' next entry is still queried.
             If lstResult IsNot Nothing Then
-                For Each rulesItem In lstResult
+                For Each attdat In lstResult
                     Dim orow As DataRow = dtAttchList.NewRow
-                    orow.Item("gDocType") = rulesItem.DocType.Trim
-                    orow.Item("gDocID") = rulesItem.DocId
-                    orow.Item("gDocDate") = rulesItem.DocDate
-                    orow.Item("gKey") = rulesItem.DocKey
-                    orow.Item("gDescription") = rulesItem.Description
-                    orow.Item("gFileType") = rulesItem.FileType
-                    orow.Item("gUploadDate") = rulesItem.UploadDate
-                    orow.Item("gTimesViewed") = rulesItem.ViewCount
-                    orow.Item("gLastUser") = rulesItem.RemUserId
-                    orow.Item("gLastUserDate") = rulesItem.LastViewDate
-                    orow.Item("gLastUserTime") = rulesItem.LastViewTime
-                    orow.Item("gDistrict") = rulesItem.DiNo
-                    orow.Item("gDeleted") = rulesItem.DeletedFlag
+                    orow.Item("gDocType") = attdat.DocType.Trim
+                    orow.Item("gDocID") = attdat.DocId
+                    orow.Item("gDocDate") = attdat.DocDate
+                    orow.Item("gKey") = attdat.DocKey
+                    orow.Item("gDescription") = attdat.Description
+                    orow.Item("gFileType") = attdat.FileType
+                    orow.Item("gUploadDate") = attdat.UploadDate
+                    orow.Item("gTimesViewed") = attdat.ViewCount
+                    orow.Item("gLastUser") = attdat.RemUserId
+                    orow.Item("gLastUserDate") = attdat.LastViewDate
+                    orow.Item("gLastUserTime") = attdat.LastViewTime
+                    orow.Item("gDistrict") = attdat.DiNo
+                    orow.Item("gDeleted") = attdat.DeletedFlag
                     dtAttchList.Rows.Add(orow)
                 Next
 
@@ -116,9 +116,9 @@ Public Module ModGlobal
                     MsgBox(ex.Message, , "Attachments")
                 End Try
             Else
-                Dim hwnd As Integer
-                hwnd = ShellExecuteA(intHandle, "open", fileName, "", "", 1)
-                If hwnd <= 32 Then MsgBox("The attachment could not be opened.", , "Attachments")
+                Dim RetVal As Integer
+                RetVal = ShellExecuteA(intHandle, "open", fileName, "", "", 1)
+                If RetVal <= 32 Then MsgBox("The attachment could not be opened.", , "Attachments")
             End If
         Else
             MsgBox(strerrmsg, , "Attachments")

@@ -29,7 +29,7 @@ Public Class frmAttachments
     Private _addattchparms As List(Of AttachmemtParms)
     Private _attchparmsvalid As New List(Of AttachmemtParms)
     Private _addattchparmsvalid As New List(Of AttachmemtParms)
-    Private _defaultfilesiize As Integer
+    Private _defaultFileSize As Integer
 
     Private _DocType() As String = Nothing
     Private _AddDocTypes As List(Of String)
@@ -103,10 +103,10 @@ Public Class frmAttachments
         Dim fsatt As New TELTANORNetRestClients.UserSecs.ATTFSXX
         holdusersecdto = _holdUsersecs.Find(Function(c) c.UserSecId = strholdusersec)
         If holdusersecdto Is Nothing Then
-            _defaultfilesiize = 9999
+            _defaultFileSize = 9999
         Else
             fsatt.SetUsersec(holdusersecdto.UserSecParm)
-            _defaultfilesiize = fsatt.MaxSize
+            _defaultFileSize = fsatt.MaxSize
         End If
 
         Dim att As New TELTANORNetRestClients.UserSecs.ATTCHXX
@@ -141,7 +141,7 @@ Public Class frmAttachments
                             fsatt.SetUsersec(holdusersecdto.UserSecParm)
                             attparam.DocSize = fsatt.MaxSize
                         Else
-                            attparam.DocSize = _defaultfilesiize
+                            attparam.DocSize = _defaultFileSize
                         End If
                         _addattchparmsvalid.Add(attparam)
 
@@ -251,11 +251,11 @@ Public Class frmAttachments
     End Sub
 
     Private Sub mnuChangeURL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuChangeURL.Click, tsbChangeURL.Click
-        Dim _Doc As String = grdMain.GetCellValue(1, grdMain.GetCurrentRow).ToString
-        Dim _Desc As String = grdMain.GetCellValue(3, grdMain.GetCurrentRow).ToString
-        Dim _DocID As String = grdMain.GetCellValue(0, grdMain.GetCurrentRow).ToString
-        Dim _DocKey As String = grdMain.GetCellValue(4, grdMain.GetCurrentRow).ToString
-        Dim oiAddChng As New frmUploadFileChange(_District, _DistrictName, _Doc, _Desc, _DocID, _DocKey, _addattchparmsvalid)
+        Dim docid As String = grdMain.GetCellValue(1, grdMain.GetCurrentRow).ToString
+        Dim key As String = grdMain.GetCellValue(3, grdMain.GetCurrentRow).ToString
+        Dim docType As String = grdMain.GetCellValue(0, grdMain.GetCurrentRow).ToString
+        Dim description As String = grdMain.GetCellValue(4, grdMain.GetCurrentRow).ToString
+        Dim oiAddChng As New frmUploadFileChange(_District, _DistrictName, docid, key, docType, description, _addattchparmsvalid)
         AddHandler oiAddChng.AttachmentAdded, AddressOf AttachmentAdded
         Try
             oiAddChng.ShowDialog(Me)
@@ -499,24 +499,24 @@ Public Class frmAttachments
         _DocTypesWAttachments.Clear()
 
 
-        For Each doctype In _attchparmsvalid
+        For Each attparam In _attchparmsvalid
 
             Dim pDataRequest As New DTO.SysCtl.Attachments.AttachmentsListRequestDto
             pDataRequest.AppId = _DocAPP
             pDataRequest.DiNo = CInt(_District)
             pDataRequest.User = _User
-            pDataRequest.DocType = doctype.DocType
-            pDataRequest.Key = doctype.DocRef
+            pDataRequest.DocType = attparam.DocType
+            pDataRequest.Key = attparam.DocRef
             pDataRequest.YrNo = CInt(getFullYear(_Year))
             Dim strError As String = ""
             Dim lstResults As List(Of DTO.SysCtl.Attachments.AttachmentsListDto) = Nothing
             Dim webSyncCalls As New WebApiSyncCalls(Of DTO.SysCtl.Attachments.AttachmentsListDto)
-            Dim strStatus As Boolean = webSyncCalls.GetListFromQuery("/Attachments/GetAttachmentsList", lstResults, strError, pDataRequest)
+            Dim booStatus As Boolean = webSyncCalls.GetListFromQuery("/Attachments/GetAttachmentsList", lstResults, strError, pDataRequest)
 
 
 
             If lstResults IsNot Nothing AndAlso lstResults.Count > 0 Then
-                _DocTypesWAttachments.Add(doctype.DocType)
+                _DocTypesWAttachments.Add(attparam.DocType)
             End If
 
             If Not lstResults Is Nothing Then
@@ -524,7 +524,7 @@ Public Class frmAttachments
                     AddAttachmentToDataset(attdat, _SU)
                 Next
             End If
-            If Not strStatus Then
+            If Not booStatus Then
                 DisplayStatus(strError)
             End If
         Next

@@ -218,50 +218,50 @@ Public Class frmUploadFileQuick
             ' Only the document types listed below produce a row; any other DocType in the list is
             ' skipped without notice. A DocType that appears twice gives two rows with the same
             ' Value, and selecting by value picks the first.
-            For Each Attchment As ModGlobal.AttachmemtParms In _addattchparms
+            For Each attparam As ModGlobal.AttachmemtParms In _addattchparms
 
 
-                Select Case Attchment.DocType
+                Select Case attparam.DocType
 
                     Case "REQ"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "REQ"
                         _row.Item("Description") = "REQ - Requisition"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "PO"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "PO"
                         _row.Item("Description") = "PO  - Purchase Order"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "PM"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "PM"
                         _row.Item("Description") = "PM  - Payment"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "PV"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "PV"
                         _row.Item("Description") = "PV   - Pay Voucher"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "CM"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "CM"
                         _row.Item("Description") = "CM - Credit Memos"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
 
                     Case "LB"
@@ -269,104 +269,104 @@ Public Class frmUploadFileQuick
                         _row = _table.NewRow()
                         _row.Item("Value") = "LB"
                         _row.Item("Description") = "LB - Liabilities"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "CL"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "CL"
                         _row.Item("Description") = "CL - Payables Payments"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "RC"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "RC"
                         _row.Item("Description") = "RC - Revolving Cash"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "EP"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "EP"
                         _row.Item("Description") = "EP - Set Up Payables"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "TC"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "TC"
                         _row.Item("Description") = "TC - Travel Claims"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "BA"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "BA"
                         _row.Item("Description") = "BA - AP Batch"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "CNTRCT"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "CNTRCT"
                         _row.Item("Description") = "CNTRCT - Contract"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "OTHER"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "OTHER"
                         _row.Item("Description") = "OTHER - Other"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "W9"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "W9"
                         _row.Item("Description") = "W9 - W9"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "FA"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "FA"
                         _row.Item("Description") = "FA - Fixed Assets"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "SA"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "SA"
                         _row.Item("Description") = "SA - Adjustments"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "BI"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "BI"
                         _row.Item("Description") = "BI - Back Issues"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "BO"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "BO"
                         _row.Item("Description") = "BO - Backorders"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
 
                     Case "CI"
@@ -374,120 +374,120 @@ Public Class frmUploadFileQuick
                         _row = _table.NewRow()
                         _row.Item("Value") = "CI"
                         _row.Item("Description") = "CI - Cancelled Issues"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "CR"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "CR"
                         _row.Item("Description") = "CR - Credits"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "IS"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "IS"
                         _row.Item("Description") = "IS - Issues"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "SO"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "SO"
                         _row.Item("Description") = "SO - Orders"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "SR"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "SR"
                         _row.Item("Description") = "SR - Receipts"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "SK"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "SK"
                         _row.Item("Description") = "SK - Stock Items"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "DC"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "DC"
                         _row.Item("Description") = "DC - Cash Deposits"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "JE"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "JE"
                         _row.Item("Description") = "JE - Journal Entries"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "TF"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "TF"
                         _row.Item("Description") = "TF - Cash XFers(TF)"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "TV"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "TV"
                         _row.Item("Description") = "TV - Cash XFers(TV)"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "TP"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "TP"
                         _row.Item("Description") = "TP - Payroll Transfers"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "TQ"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "TQ"
                         _row.Item("Description") = "TQ - Payroll Transfers(X Fund)"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "001001"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "001001"
                         _row.Item("Description") = "HR - New Position"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "001002"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "001002"
                         _row.Item("Description") = "HR - Replacement"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
                     Case "001003"
                         Dim _row As DataRow
                         _row = _table.NewRow()
                         _row.Item("Value") = "001003"
                         _row.Item("Description") = "HR - Extra Time"
-                        _row.Item("RefNum") = Attchment.DocRef
-                        _row.Item("DocSize") = Attchment.DocSize
+                        _row.Item("RefNum") = attparam.DocRef
+                        _row.Item("DocSize") = attparam.DocSize
                         _table.Rows.Add(_row)
 
                 End Select
@@ -583,11 +583,11 @@ Public Class frmUploadFileQuick
             End If
 
             Dim rejectReason = ""
-            Dim testResponse As TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsUploadDto = Nothing
-            Dim webindicator As New TELTANORNetRestClients.WebApiSyncCalls(Of TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsUploadDto)()
+            Dim uploadResponse As TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsUploadDto = Nothing
+            Dim webSyncCalls As New TELTANORNetRestClients.WebApiSyncCalls(Of TELTANORNetRestClients.DTO.SysCtl.Attachments.AttachmentsUploadDto)()
             ' On a False result rejectReason holds the text shown to the user, and the form stays
             ' open for another try.
-            If webindicator.AddSingleRecord("/Attachments/UploadAttachmentDataQCC", testResponse, rejectReason, pUploadData) Then
+            If webSyncCalls.AddSingleRecord("/Attachments/UploadAttachmentDataQCC", uploadResponse, rejectReason, pUploadData) Then
                 ' Raised before Close so listeners can refresh while this form still exists.
                 RaiseEvent AttachmentAdded()
                 Enabled = True
@@ -675,9 +675,9 @@ Public Class frmUploadFileQuick
                     cboFileType.SelectedValue = fileExtension.ToUpper
                     ' Same arithmetic as the extension: the text after the last backslash, "a.pdf"
                     ' in the example above, becomes the default description.
-                    Dim path As Integer = selectedPath.LastIndexOf("\") + 1
+                    Dim slashPlace As Integer = selectedPath.LastIndexOf("\") + 1
                     Dim fileName As String
-                    fileName = Mid(selectedPath, (path + 1), Len(selectedPath) - path).Trim()
+                    fileName = Mid(selectedPath, (slashPlace + 1), Len(selectedPath) - slashPlace).Trim()
                     txtDesc.Text = fileName
                 End If
 
